@@ -5,6 +5,13 @@ Imports Foxtable.GlobalProperties
 
 Public Module UserCode
 
+    ''' <summary>
+    ''' 项目函数: True when the running framework is .NET 2.0 SP1 (2.0.50727.1433) or later.
+    ''' </summary>
+    Public Function net20sp1() As Boolean
+        Return Environment.Version >= New Version(2, 0, 50727, 1433)
+    End Function
+
     Public Sub Click_00ce994d(ByVal e As Foxtable.ControlEventArgs)
         e.Form.Close()
     End Sub
