@@ -8,6 +8,7 @@ Public Class Session
     Private ReadOnly Output As New IO.StringWriter
     Private ReadOnly Answers As New Queue(Of DialogResult)
     Private WithEvents Answerer As New Timer With {.Interval = 50, .Enabled = True}
+    Private Shared Active As Session
 
     Public Sub New(Optional ByVal folder As String = Nothing)
         If folder Is Nothing Then
@@ -20,6 +21,8 @@ Public Class Session
             Next
         End If
         Me.Folder = folder
+        If Active IsNot Nothing Then Active.Answerer.Dispose()
+        Active = Me
         Environment.CurrentDirectory = folder
         Console.SetOut(Output)
         Host.Start()
@@ -37,6 +40,18 @@ Public Class Session
     ''' <summary>The answers to the next message boxes; any other is answered OK.</summary>
     Public Sub Answer(ByVal ParamArray results() As DialogResult)
         Array.ForEach(results, AddressOf Answers.Enqueue)
+    End Sub
+
+    ''' <summary>Adds customers through the ribbon's 添加客户 form.</summary>
+    Public Sub AddCustomers(ByVal ParamArray ids() As String)
+        For Each id In ids
+            Run("Click_b8a78cfd", "value 添加客户 TextBox1 " & id, "Click_a343672b 添加客户")
+        Next
+    End Sub
+
+    ''' <summary>Adds a contract for customer row N through the 添加合同 form.</summary>
+    Public Sub AddContract(ByVal customerRow As Integer, ByVal id As String, ByVal total As Integer)
+        Run("row 客户信息 " & customerRow, "Click_3bea2163 购买设备", "set 合同信息 合同编号 " & id, "set 合同信息 总金额 " & total, "Click_d00756ff 添加合同")
     End Sub
 
     ''' <summary>The cells of a table's visible rows, a line a row, as the host shows them.</summary>
