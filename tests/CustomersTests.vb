@@ -23,7 +23,7 @@ Public Class CustomersTests
         s.Run("Click_a343672b 添加客户")
         Assert.Equal("客户编号不能为空!", s.Messages.Last())
         s.Run("value 添加客户 TextBox1 C002", "Click_a343672b 添加客户", "Click_b8a78cfd", "Click_e7b1feba 添加客户")
-        Assert.Equal({"  C001 | 企业", "  C002 | "}, s.Rows("客户信息"))
+        Assert.Equal({"  C001 | 企业", "> C002 | "}, s.Rows("客户信息"))
         s = New Session(s.Folder)
         Assert.Equal({"> C001 | 企业", "  C002 | "}, s.Rows("客户信息"))
     End Sub

@@ -228,9 +228,11 @@ Namespace Foxtable
             End Set
         End Property
 
+        ''' <summary>The row at Position; when rows went away below it, the last row, as in a grid.</summary>
         Public ReadOnly Property Current As Row
             Get
                 Dim rows = VisibleRows
+                Position = Math.Min(Position, rows.Count - 1)
                 Return If(Position >= 0 AndAlso Position < rows.Count, New Row(rows(Position), False), Nothing)
             End Get
         End Property
