@@ -1009,19 +1009,19 @@ Public Module UserCode
         ' An empty name is refused, because lookups by Name would no longer match any row.
         If e.NewText = "" Then
             e.Cancel = True '文本不能为空
-        ElseIf e.Node.Level = 0 Then '编辑的是模块节点
+        ElseIf e.Node.Level = 0 Then '编辑的是分组节点
             Dim DataTable As Foxtable.DataTable
             DataTable = DataTables("授权")
             Dim row As Foxtable.DataRow
-            row = DataTable.Find("模块 = '" & e.NewText & "' And 子模块 Is Null")
+            row = DataTable.Find("分组名 = '" & e.NewText & "' And 子模块 Is Null")
             If row IsNot Nothing Then '更改后的名称已经存在了
                 MessageBox.Show("此模块已经存在!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 e.Cancel = True
             Else '更改行数据
-                ' After a module rename, every row of that module and the node's Name are updated
+                ' After a group rename, every row of that group and the node's Name are updated
                 ' together, so later Name-based lookups still find the rows.
-                For Each row In DataTable.Select("模块 = '" & e.Node.Name & "'")
-                    row("模块") = e.NewText
+                For Each row In DataTable.Select("分组名 = '" & e.Node.Name & "'")
+                    row("分组名") = e.NewText
                 Next
                 e.Node.Name = e.NewText
             End If
@@ -1031,12 +1031,12 @@ Public Module UserCode
             Dim GroupName As String
             GroupName = e.Node.ParentNode.Name
             Dim row As Foxtable.DataRow
-            row = DataTable.Find("模块 = '" & GroupName & "' And 子模块 = '" & e.NewText & "'")
+            row = DataTable.Find("分组名 = '" & GroupName & "' And 子模块 = '" & e.NewText & "'")
             If row IsNot Nothing Then '更改后的名称已经存在了
                 MessageBox.Show("此子模块已经存在!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 e.Cancel = True
             Else '更改行数据
-                row = DataTable.Find("模块 = '" & GroupName & "' And 子模块  = '" & e.Node.Name & "'")
+                row = DataTable.Find("分组名 = '" & GroupName & "' And 子模块  = '" & e.Node.Name & "'")
                 row("子模块") = e.NewText
                 e.Node.Name = e.NewText
             End If
