@@ -37,6 +37,9 @@ Public Class Session
         Return Output.ToString().Substring(start)
     End Function
 
+    ''' <summary>The file that the next save dialog is given; without one it is cancelled.</summary>
+    Public SaveAs As String
+
     ''' <summary>The answers to the next message boxes; any other is answered OK.</summary>
     Public Sub Answer(ByVal ParamArray results() As DialogResult)
         Array.ForEach(results, AddressOf Answers.Enqueue)
@@ -72,7 +75,15 @@ Public Class Session
         For Each dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList()
             Dim text = dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Messages.Add(If(text Is Nothing, dialog.Text, text.GetValue(dialog)))
-            dialog.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
+            If text Is Nothing AndAlso SaveAs IsNot Nothing Then
+                ' A file dialog: the file name is typed in and Save is clicked.
+                Dim controls = dialog.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control).Append(c)).ToList()
+                controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = SaveAs
+                controls.OfType(Of Button).First(Function(b) b.Text.Contains("Save")).PerformClick()
+                SaveAs = Nothing
+            Else
+                dialog.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), If(text Is Nothing, DialogResult.Cancel, DialogResult.OK))
+            End If
         Next
     End Sub
 End Class
