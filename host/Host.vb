@@ -17,6 +17,7 @@ Public Module Host
             End Sub) With {.IsBackground = True}
         reader.Start()
         Application.Run(Window)
+        ' Ends at once: Mono would otherwise finalize a tray icon after the window system is gone.
         Environment.Exit(0)
     End Sub
 

@@ -214,19 +214,23 @@ Namespace Foxtable
             End Get
             Set(ByVal value As String)
                 _Filter = value
-                Dim kept = DataTable.DataTable.Select(value)
-                Hidden = New HashSet(Of System.Data.DataRow)(DataTable.DataTable.Select().Except(kept))
-                Grouped = Nothing
-                Position = If(kept.Length > 0, 0, -1)
+                Apply(value)
             End Set
         End Property
 
         ''' <summary>False shows all rows.</summary>
         Public WriteOnly Property ApplyFilter As Boolean
             Set(ByVal value As Boolean)
-                Filter = If(value, _Filter, "")
+                Apply(If(value, _Filter, ""))
             End Set
         End Property
+
+        Private Sub Apply(ByVal filter As String)
+            Dim kept = DataTable.DataTable.Select(filter)
+            Hidden = New HashSet(Of System.Data.DataRow)(DataTable.DataTable.Select().Except(kept))
+            Grouped = Nothing
+            Position = If(kept.Length > 0, 0, -1)
+        End Sub
 
         ''' <summary>The row at Position; when rows went away below it, the last row, as in a grid.</summary>
         Public ReadOnly Property Current As Row
