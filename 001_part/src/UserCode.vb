@@ -6,7 +6,7 @@ Imports Foxtable.GlobalProperties
 Public Module UserCode
 
     ''' <summary>
-    ''' 项目函数: True when the running framework is .NET 2.0 SP1 (2.0.50727.1433) or later.
+    ''' A project function: True when the running framework is .NET 2.0 SP1 (2.0.50727.1433) or later.
     ''' </summary>
     Public Function net20sp1() As Boolean
         Return Environment.Version >= New Version(2, 0, 50727, 1433)
