@@ -197,7 +197,7 @@ Namespace Foxtable
             For Each c As System.Data.DataColumn In table.DataTable.Columns
                 If c.ColumnName <> "_Identify" Then Cols.Add(New Col With {.DataCol = New DataCol With {.Column = c}})
             Next
-            If VisibleRows.Count > 0 Then Position = 0
+            Apply("")
         End Sub
 
         ''' <summary>The rows the view shows: those the filter kept, and every row added since.</summary>
