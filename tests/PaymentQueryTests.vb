@@ -9,9 +9,9 @@ Public Class PaymentQueryTests
     Private Shared Function WithPayments() As Session
         Dim s As New Session
         s.AddRow("收款管理", "合同编号 H1", "客户编号 C1", "收款类型 销售收款", "收款日期 " & Day(-1), "本次收款 300", "是否结账 True")
-        s.AddRow("收款管理", "合同编号 H1", "客户编号 C1", "收款类型 销售收款", "收款日期 " & Day(3), "本次收款 200", "收款次数 2", "是否结账 False")
-        s.AddRow("收款管理", "维修单号 W1", "客户编号 C2", "收款类型 维修收款", "收款日期 " & Day(0), "本次收款 50", "收款次数 1", "是否结账 False")
-        s.AddRow("收款管理", "维修单号 W1", "客户编号 C2", "收款类型 维修收款", "收款日期 " & Day(10), "本次收款 70", "是否结账 False")
+        s.AddRow("收款管理", "合同编号 H1", "客户编号 C1", "收款类型 销售收款", "收款日期 " & Day(3), "本次收款 200", "收款次数 2")
+        s.AddRow("收款管理", "维修单号 W1", "客户编号 C2", "收款类型 维修收款", "收款日期 " & Day(0), "本次收款 50", "收款次数 1")
+        s.AddRow("收款管理", "维修单号 W1", "客户编号 C2", "收款类型 维修收款", "收款日期 " & Day(10), "本次收款 70")
         Return s
     End Function
 
@@ -75,12 +75,13 @@ Public Class PaymentQueryTests
     <Fact>
     Public Sub TickedPaymentsAreDeletedAfterYes()
         Dim s = WithPayments()
+        s.Run("Click_e9fee5e1 收款查询")
         s.Answer(DialogResult.No, DialogResult.Yes, DialogResult.Yes, DialogResult.Yes)
         For Each handler In {"Click_c68a4fb4", "Click_c68a4fb4", "Click_de7780c1", "Click_ed2cc785"}
             s.Run("check 收款管理 0", handler & " 收款查询")
         Next
         Assert.Equal(4, s.Messages.Where(Function(m) m = "确定删除选中收款纪录吗?").Count())
-        Assert.Equal({"70"}, Column(s, "收款管理", 9))
+        Assert.Equal({"500", "70", "120"}, Column(s, "收款管理", 9))
     End Sub
 
 End Class

@@ -22,7 +22,7 @@ Public Class RepairsTests
         Assert.Equal({"> W2 | C2 |  | 300 | 0 | 300"}, s.Rows("维修单管理"))
         Assert.Equal({"> W2 | C2 | D2 | 泵 | X | 待修 | "}, s.Rows("维修设备管理"))
         Assert.Equal({"> W2 | D2 | C2 | 阀 | Y | P2"}, s.Rows("已售配件"))
-        Assert.Equal({">  | W2 | C2 | 维修收款 | 100 | 1 | "}, s.Rows("收款管理").Select(Function(l) l.Replace("|  |", "|").Replace("2026-12-01 | 300 | 0 | 300 | ", "")))
+        Assert.Equal({">  | W2 | C2 | 维修收款 | 100 | 1 | False"}, s.Rows("收款管理").Select(Function(l) l.Replace("|  |", "|").Replace("2026-12-01 | 300 | 0 | 300 | ", "")))
         s.Run("row 客户信息 -1", "AfterLoad_c52dd238 设备维修")
         Assert.Empty({"维修单管理", "维修设备管理", "已售配件", "收款管理"}.SelectMany(Function(t) s.Rows(t)))
     End Sub
@@ -77,7 +77,7 @@ Public Class RepairsTests
         s.Run("set 收款管理 收款日期 2026-12-02", "set 收款管理 本次收款 120", "set 收款管理 收款次数 2", "Click_c1631c0d 维修收款", "Click_5ef8d39a 设备维修")
         Assert.Equal("本条信息已经结账!!", s.Messages.Last())
         Assert.Equal({"> W1 | C1 |  | 300 | 120 | 180"}, s.Rows("维修单管理"))
-        Assert.Equal({"   | W1 | C1 | 维修收款 |  | 2026-12-01 | 300 | 0 | 300 | 100 | 1 | ",
+        Assert.Equal({"   | W1 | C1 | 维修收款 |  | 2026-12-01 | 300 | 0 | 300 | 100 | 1 | False",
                       ">  | W1 | C1 | 维修收款 |  | 2026-12-02 | 300 | 120 | 180 | 120 | 2 | True"}, s.Rows("收款管理"))
     End Sub
 

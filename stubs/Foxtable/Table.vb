@@ -289,7 +289,8 @@ Namespace Foxtable
             End Sub
 
             Private Function List(ByVal withGroups As Boolean) As List(Of System.Data.DataRow)
-                Return If(withGroups AndAlso Table.Grouped IsNot Nothing, Table.Grouped, Table.VisibleRows)
+                ' Deleted rows leave the grouped view as they leave the plain one.
+                Return If(withGroups AndAlso Table.Grouped IsNot Nothing, Table.Grouped.Where(Function(r) (r.RowState And (System.Data.DataRowState.Deleted Or System.Data.DataRowState.Detached)) = 0).ToList(), Table.VisibleRows)
             End Function
 
             Public Function Count(Optional ByVal withGroups As Boolean = False) As Integer
