@@ -17,8 +17,19 @@ Public Module Host
             End Sub) With {.IsBackground = True}
         reader.Start()
         Application.Run(Window)
-        ' Ends at once: Mono would otherwise finalize a tray icon after the window system is gone.
-        Environment.Exit(0)
+        CloseProject()
+        ' What the parts' modules hold (003's tray icon) goes while the window system is there:
+        ' Mono would otherwise finalize it after, and crash.
+        For Each field In Functions.Modules.SelectMany(Function(m) m.GetFields())
+            TryCast(field.GetValue(Nothing), IDisposable)?.Dispose()
+        Next
+    End Sub
+
+    ''' <summary>Closes the project, as the host program does: every data table's unsaved changes go into the data file.</summary>
+    Public Sub CloseProject()
+        For Each table In DataTables
+            table.Save()
+        Next
     End Sub
 
     ''' <summary>Opens the project in the working folder, as the host program does.</summary>

@@ -89,6 +89,9 @@ Public Class SalesTests
         Assert.Equal({"  H1 |  | C1 | 销售收款 |  | 2026-12-02 | 1000 | 400 | 600 | 100 | 2 | False"}, s.Rows("收款管理").Skip(1).Select(Function(l) "  " & l.Substring(2)).Distinct())
         s.Run("Enter_1b6d51e9 添加收款 ComboBox2", "Enter_56fa86d1 付款信息 ComboBox2", "Enter_98ec93d2 维修收款 ComboBox2")
         Assert.Equal(3, s.Run("show 添加收款", "show 付款信息", "show 维修收款").Split({"ComboBox2 =  [王]"}, StringSplitOptions.None).Length - 1)
+        Host.CloseProject()
+        s = New Session(s.Folder)
+        Assert.Equal({"> H1 | C1 |  | 1000 | 400 | 600"}, s.Rows("合同信息"))
     End Sub
 
 End Class
