@@ -91,6 +91,8 @@ Public Module Host
                 Functions.Execute("LoadUserSetting")
             Case "table"
                 MainTable = Tables(w(1))
+            Case "add"
+                Tables(w(1)).AddNew()
             Case "row"
                 CurrentTable = Tables(w(1))
                 CurrentTable.Position = CInt(w(2))
@@ -156,10 +158,10 @@ Public Module Host
         Return Nothing
     End Function
 
-    ''' <summary>Prints a table's visible rows, a form's controls, or a ribbon item with the items in it.</summary>
+    ''' <summary>Prints a table's visible rows, a form's controls (an open form before a table), or a ribbon item with the items in it.</summary>
     Private Sub Show(ByVal name As String)
         Dim table = Tables(name)
-        If table IsNot Nothing Then
+        If table IsNot Nothing AndAlso Not (Forms.ContainsKey(name) AndAlso Forms(name).Opened) Then
             Console.WriteLine("table " & name & ": " & String.Join(" | ", table.Cols.Select(Function(c) c.Name)))
             Dim current = table.Current
             For i = 0 To table.Rows.Count(True) - 1

@@ -30,17 +30,17 @@ Public Class RightsTests
         Assert.Equal("数据 visible=True enabled=False", s.Run("show 数据").Split(vbLf)(0))
     End Sub
 
-    ''' <summary>A tree of the 授权 form, a node a line, with its check box.</summary>
-    Private Shared Function Nodes(ByVal tree As String) As String()
-        Return CType(Forms("授权").Controls(tree), WinForm.TreeView).AllNodes.Select(Function(n) If(n.Checked, "[x] ", "[ ] ") & n.Text).ToArray()
+    ''' <summary>A tree of the open 授权 form, a node a line, with its check box, as the host shows it.</summary>
+    Private Shared Function Nodes(ByVal s As Session, ByVal tree As String) As String()
+        Return s.Rows("授权").SkipWhile(Function(l) l.Trim() <> tree & " =").Skip(1).TakeWhile(Function(l) l.StartsWith("    ")).Select(Function(l) l.Trim()).ToArray()
     End Function
 
     <Fact>
     Public Sub RightsFormGrantsUsersAndRenamesGroups()
         Dim s = WithRights()
         s.Run("login 王 经理", "login 李 经理", "Click_cc943615", "AfterLoad_4f819148 授权", "AfterSelectNode_e9c07863 授权 TreeView1 收款查询")
-        Assert.Equal({"[ ] 客户", "[ ] 删除客户", "[ ] 添加客户", "[ ] 收款", "[ ] 收款查询", "[ ] 筛选"}, Nodes("TreeView1"))
-        Assert.Equal({"[x] 王", "[x] 王", "[x] 李", "[x] 李"}, Nodes("TreeView2"))
+        Assert.Equal({"[ ] 客户", "[ ] 删除客户", "[ ] 添加客户", "[ ] 收款", "[ ] 收款查询", "[ ] 筛选"}, Nodes(s, "TreeView1"))
+        Assert.Equal({"[x] 王", "[x] 王", "[x] 李", "[x] 李"}, Nodes(s, "TreeView2"))
         s.Run("AfterSelectNode_e9c07863 授权 TreeView1 删除客户", "AfterCheckNode_8881b161 授权 TreeView2 李")
         Assert.Equal("李", DataTables("授权").DataRows(1)("用户"))
         s.Run("AfterCheckNode_8881b161 授权 TreeView2 李")
@@ -48,12 +48,12 @@ Public Class RightsTests
         s.Run("AfterEditNode_e9c07863 授权 TreeView1 收款 财务", "AfterEditNode_e9c07863 授权 TreeView1 删除客户 删除", "AfterEditNode_e9c07863 授权 TreeView1 添加客户 删除",
               "AfterEditNode_e9c07863 授权 TreeView1 财务 客户", "AfterEditNode_e9c07863 授权 TreeView1 筛选")
         Assert.Equal({"此子模块已经存在!", "此模块已经存在!"}, s.Messages)
-        Assert.Equal({"[ ] 客户", "[ ] 删除", "[ ] 添加客户", "[ ] 财务", "[ ] 收款查询", "[ ] 筛选"}, Nodes("TreeView1"))
+        Assert.Equal({"[ ] 客户", "[ ] 删除", "[ ] 添加客户", "[ ] 财务", "[ ] 收款查询", "[ ] 筛选"}, Nodes(s, "TreeView1"))
         Assert.Equal({"客户|", "客户|删除", "客户|添加客户", "财务|收款查询", "筛选|"}, DataTables("授权").DataRows.Select(Function(r) r("分组名") & "|" & r("子模块")))
         s.Run("Leave_e9c07863 授权 TreeView1")
-        Assert.Contains("[ ] 删除←", Nodes("TreeView1"))
+        Assert.Contains("[ ] 删除←", Nodes(s, "TreeView1"))
         s.Run("Enter_e9c07863 授权 TreeView1", "NodeMouseDoubleClick_e9c07863 授权 TreeView2 王")
-        Assert.Contains("[ ] 删除", Nodes("TreeView1"))
+        Assert.Contains("[ ] 删除", Nodes(s, "TreeView1"))
         Assert.True(Forms("授权").Controls("TreeView2").Focused)
         Assert.Equal("closed 授权" & vbLf, s.Run("Click_c69539f9 授权"))
         s.Run("AfterEditNode_e9c07863 授权 TreeView1 筛选 查询")

@@ -57,13 +57,12 @@ Public Class Session
         Run("row 客户信息 " & customerRow, "Click_3bea2163 购买设备", "set 合同信息 合同编号 " & id, "set 合同信息 总金额 " & total, "Click_d00756ff 添加合同")
     End Sub
 
-    ''' <summary>Types a row into a table, each cell as "COLUMN VALUE", and saves it.</summary>
+    ''' <summary>Types a row into a table, each cell as "COLUMN VALUE".</summary>
     Public Sub AddRow(ByVal table As String, ByVal ParamArray cells() As String)
-        Tables(table).AddNew()
+        Run("add " & table)
         For Each cell In cells
             Run("set " & table & " " & cell)
         Next
-        Tables(table).Current.Save()
     End Sub
 
     ''' <summary>The cells of a table's visible rows, a line a row, as the host shows them.</summary>
