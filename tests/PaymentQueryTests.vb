@@ -58,7 +58,7 @@ Public Class PaymentQueryTests
     End Sub
 
     <Fact>
-    Public Sub PaymentIsPostedToItsContract()
+    Public Sub PaymentIsPostedToItsContractOrRepairOrder()
         Dim s = WithPayments()
         s.AddRow("合同信息", "合同编号 H1", "客户编号 C1", "总金额 1000", "已收款 200", "未收款 800")
         s.Run("row 收款管理 0", "Click_df30e7f0 收款查询", "row 收款管理 1", "set 收款管理 本次收款 300")
@@ -69,7 +69,10 @@ Public Class PaymentQueryTests
         s.Run("row 收款管理 2", "Click_33dc1cfa 付款信息")
         Assert.Equal("没有此维修记录,情查询维修单和销售单!", s.Messages.Last())
         Assert.Equal({"> H1 | C1 |  | 1000 | 500 | 500"}, s.Rows("合同信息"))
-        Assert.Equal({"True", "True", "False", "False"}, Column(s, "收款管理", 11))
+        s.AddRow("维修单管理", "维修单号 W1", "总金额 300", "已收款 0", "未收款 300")
+        s.Run("row 收款管理 2", "Click_33dc1cfa 付款信息")
+        Assert.Equal({"> W1 |  |  | 300 | 50 | 250"}, s.Rows("维修单管理"))
+        Assert.Equal({"True", "True", "True", "False"}, Column(s, "收款管理", 11))
     End Sub
 
     <Fact>

@@ -79,6 +79,8 @@ Public Class RepairsTests
         Assert.Equal({"> W1 | C1 |  | 300 | 120 | 180"}, s.Rows("维修单管理"))
         Assert.Equal({"   | W1 | C1 | 维修收款 |  | 2026-12-01 | 300 | 0 | 300 | 100 | 1 | False",
                       ">  | W1 | C1 | 维修收款 |  | 2026-12-02 | 300 | 120 | 180 | 120 | 2 | True"}, s.Rows("收款管理"))
+        s.Run("set 维修单管理 总金额 400", "Click_6d426eef 维修单查询")
+        Assert.Equal({"> W1 | C1 |  | 400 | 120 | 280"}, s.Rows("维修单管理"))
     End Sub
 
     <Fact>

@@ -180,7 +180,8 @@ Public Module UserCode
         Else
 
             Dim RowS As Foxtable.DataRow
-            RowS = DataTables("合同信息").Find("[合同编号] = '" & Frow("合同编号") & "'")
+            ' Without a contract, the payment is posted to the repair order of its 维修单号.
+            RowS = DataTables("维修单管理").Find("[维修单号] = '" & Frow("维修单号") & "'")
             If RowS Is Nothing <> True Then
                 If Tables("收款管理").Current.IsNull("收款类型") Then
                     MessageBox.Show("收款类型不能为空!")
@@ -223,6 +224,11 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_3bea2163(ByVal e As Foxtable.ControlEventArgs)
+        ' A new row needs a current customer to belong to.
+        If Tables("客户信息").Current Is Nothing Then
+            MessageBox.Show("确保客户信息选中个数为一个!!", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
         Dim sRow As Foxtable.Row
         sRow = Tables("合同信息").AddNew()
         Dim vRow As Foxtable.Row
@@ -387,7 +393,8 @@ Public Module UserCode
         ElseIf Tables("维修单管理").Current.IsNull("总金额") Then
             MessageBox.Show("总金额不能为空!")
         Else
-            row("未收款") = row("总金额")
+            ' Payments already posted to the order stay counted.
+            row("未收款") = row("总金额") - row("已收款")
             Tables("维修单管理").Current.Save()
             Forms("维修单查询").Close()
         End If
@@ -1130,6 +1137,11 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_ec487424(ByVal e As Foxtable.ControlEventArgs)
+        ' A new row needs a current customer to belong to.
+        If Tables("客户信息").Current Is Nothing Then
+            MessageBox.Show("确保客户信息选中个数为一个!!", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
         Dim sRow As Foxtable.Row
         sRow = Tables("维修单管理").AddNew()
         Dim vRow As Foxtable.Row

@@ -442,7 +442,7 @@ Public Module UserCode
         ' after a Yes answer.
         If GlobalProperties.MainTable.Name = "客户信息" Then
             Dim s = MessageBox.Show("确定删除该客户吗?", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            If s = DialogResult.Yes Then
+            If s = DialogResult.Yes AndAlso GlobalProperties.Tables("客户信息").Current IsNot Nothing Then
                 GlobalProperties.Tables("客户信息").Current.Delete()
             End If
         End If
