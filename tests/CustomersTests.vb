@@ -1,4 +1,4 @@
-' Issue 2: the project opens from the data file that 004's handler names; customers are added.
+' The project opens from the data file that 004's handler names; customers are added.
 Public Class CustomersTests
 
     <Fact>

@@ -1,4 +1,4 @@
-' Issue 5: the payment query form 收款查询 and the form 付款信息.
+' The payment query form 收款查询 and the form 付款信息.
 Public Class PaymentQueryTests
 
     Private Shared Function Day(ByVal offset As Integer) As String

@@ -1,4 +1,4 @@
-' Issue 4: repair orders, repaired devices, parts, repair payments and the printed repair sheet.
+' Repair orders, repaired devices, parts, repair payments and the printed repair sheet.
 Public Class RepairsTests
 
     ''' <summary>An order of customer row N, with a repaired device, a part and a saved payment.</summary>

@@ -1,4 +1,4 @@
-' Issue 7: the ribbon and context commands of 002_part.
+' The ribbon and context commands of 002_part.
 Public Class RibbonTests
 
     ''' <summary>Every 002 handler that only forwards to a built-in command, and that command.</summary>

@@ -1,4 +1,4 @@
-' Issue 6: login and LoadUserSetting, the 授权 form, and registration (系统注册).
+' Login and LoadUserSetting, the 授权 form, and registration (系统注册).
 Public Class RightsTests
 
     Private Shared Function WithRights() As Session

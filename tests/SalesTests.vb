@@ -1,4 +1,4 @@
-' Issue 3: contracts, sold devices and sales payments (form 购买设备 and the forms it opens).
+' Contracts, sold devices and sales payments (form 购买设备 and the forms it opens).
 Public Class SalesTests
 
     <Fact>

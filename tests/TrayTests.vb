@@ -1,4 +1,4 @@
-' Issue 8: 003_My hides the main window to the tray and brings it back.
+' 003_My hides the main window to the tray and brings it back.
 Public Class TrayTests
 
     <Fact>
