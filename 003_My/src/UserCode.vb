@@ -11,14 +11,14 @@ Public Module UserCode
     ''' Call once before HideForm. A second call adds the menu items and click handlers again.
     ''' </summary>
     Public Sub InitNotifyIcon()
-        Dim test As New ToolStripMenuItem()   '菜单变量为全局变量, 菜单名称如果是代码生成, 需要手动加入
-        Dim test2 As New ToolStripMenuItem
-        test.Text = "显示主窗体"
-        test2.Text = "退出"
-        菜单变量.Items.Add(test)
-        菜单变量.Items.Add(test2)
-        AddHandler test.Click, AddressOf 方法1
-        AddHandler test2.Click, AddressOf 方法2
+        Dim 显示主窗体 As New ToolStripMenuItem()   '菜单变量为全局变量, 菜单名称如果是代码生成, 需要手动加入
+        Dim 退出 As New ToolStripMenuItem
+        显示主窗体.Text = "显示主窗体"
+        退出.Text = "退出"
+        菜单变量.Items.Add(显示主窗体)
+        菜单变量.Items.Add(退出)
+        AddHandler 显示主窗体.Click, AddressOf 显示主窗体_Click
+        AddHandler 退出.Click, AddressOf 退出_Click
 
         AddHandler NotifyIcon.DoubleClick, AddressOf NotifyIcon_DoubleClick
         NotifyIcon.BalloonTipText = "我在这里,双击打开主界面! " & vbCrLf & "Win7用户请注意,图标会自动隐藏.需要设置为""显示图标和通知"""
@@ -31,7 +31,7 @@ Public Module UserCode
         NotifyIcon.ContextMenuStrip = 菜单变量
     End Sub
 
-    Private Sub 方法1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 显示主窗体_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Assumes the 客户信息 grid sits on a Form, or the cast throws.
         Dim f As Form = CType(Tables("客户信息").Grid.TopLevelControl, Form)
         f.ShowInTaskbar = True
@@ -39,7 +39,7 @@ Public Module UserCode
         f.Show()
     End Sub
 
-    Private Sub 方法2(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 退出_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Syscmd.Project.Exit()
     End Sub
 
