@@ -441,8 +441,8 @@ Public Module UserCode
         ' Deletion only happens while 客户信息 is the main table. It removes that table's current row
         ' after a Yes answer.
         If GlobalProperties.MainTable.Name = "客户信息" Then
-            Dim s = MessageBox.Show("确定删除该客户吗?", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            If s = DialogResult.Yes AndAlso GlobalProperties.Tables("客户信息").Current IsNot Nothing Then
+            Dim result = MessageBox.Show("确定删除该客户吗?", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            If result = DialogResult.Yes AndAlso GlobalProperties.Tables("客户信息").Current IsNot Nothing Then
                 GlobalProperties.Tables("客户信息").Current.Delete()
             End If
         End If
@@ -494,9 +494,9 @@ Public Module UserCode
         Dim col = curTable.Cols(curTable.ColSel)
         '调整按钮的文字
         Dim buttonLess = DirectCast(menu.Items("Less"), RibbonMenu.Button) '永久筛选_小于..
-        Dim buttonLessOrEquel = DirectCast(menu.Items("LessOrEqual"), RibbonMenu.Button) '永久筛选_小于或等于..
+        Dim buttonLessOrEqual = DirectCast(menu.Items("LessOrEqual"), RibbonMenu.Button) '永久筛选_小于或等于..
         Dim buttonMore = DirectCast(menu.Items("More"), RibbonMenu.Button) '永久筛选_大于..
-        Dim buttonMoreOrEquel = DirectCast(menu.Items("MoreOrEqual"), RibbonMenu.Button) '永久筛选_大于或等于..
+        Dim buttonMoreOrEqual = DirectCast(menu.Items("MoreOrEqual"), RibbonMenu.Button) '永久筛选_大于或等于..
 
         ' Date columns use earlier/later wording instead of less/more. Columns that are neither
         ' date nor numeric keep their current captions.
@@ -504,14 +504,14 @@ Public Module UserCode
 
             buttonLess.Text = "早于..."
             buttonMore.Text = "晚于..."
-            buttonLessOrEquel.Text = "不晚于..."
-            buttonMoreOrEquel.Text = "不早于..."
+            buttonLessOrEqual.Text = "不晚于..."
+            buttonMoreOrEqual.Text = "不早于..."
 
         ElseIf col.IsNumeric Then
             buttonLess.Text = "小于..."
             buttonMore.Text = "大于..."
-            buttonLessOrEquel.Text = "不大于..."
-            buttonMoreOrEquel.Text = "不小于..."
+            buttonLessOrEqual.Text = "不大于..."
+            buttonMoreOrEqual.Text = "不小于..."
         End If
     End Sub
     Public Sub MouseEnter_5ae1363b(ByVal e As Foxtable.RibbonMenuButtonEventArgs)
@@ -522,24 +522,24 @@ Public Module UserCode
         Dim col = curTable.Cols(curTable.ColSel)
 
         Dim buttonLess = DirectCast(menu.Items("Less"), Foxtable.RibbonMenu.Button) '永久筛选_小于..
-        Dim buttonLessOrEquel = DirectCast(menu.Items("LessOrEqual"), Foxtable.RibbonMenu.Button) '永久筛选_小于或等于..
+        Dim buttonLessOrEqual = DirectCast(menu.Items("LessOrEqual"), Foxtable.RibbonMenu.Button) '永久筛选_小于或等于..
         Dim buttonMore = DirectCast(menu.Items("More"), Foxtable.RibbonMenu.Button) '永久筛选_大于..
-        Dim buttonMoreOrEquel = DirectCast(menu.Items("MoreOrEqual"), Foxtable.RibbonMenu.Button) '永久筛选_大于或等于..
+        Dim buttonMoreOrEqual = DirectCast(menu.Items("MoreOrEqual"), Foxtable.RibbonMenu.Button) '永久筛选_大于或等于..
         '永久筛选_等于
         Dim buttonEqual = DirectCast(menu.Items("Equal"), Foxtable.RibbonMenu.Button)
         '永久筛选_不等于
         Dim buttonNotEqual = DirectCast(menu.Items("NotEqual"), Foxtable.RibbonMenu.Button)
         '永久筛选_相同时段
-        Dim menuButtonSameField = DirectCast(menu.Items("SamePeriod"), Foxtable.RibbonMenu.MenuButton)
+        Dim menuButtonSamePeriod = DirectCast(menu.Items("SamePeriod"), Foxtable.RibbonMenu.MenuButton)
         '永久筛选_时段
-        Dim menuButtonField = DirectCast(menu.Items("Period"), Foxtable.RibbonMenu.MenuButton)
+        Dim menuButtonPeriod = DirectCast(menu.Items("Period"), Foxtable.RibbonMenu.MenuButton)
 
         '永久筛选_分隔符
         Dim Separator = DirectCast(menu.Items("Separator"), Foxtable.RibbonMenu.Separator)
         '永久筛选_文本筛选
         Dim menuButtonStringFilter = DirectCast(menu.Items("StringFilter"), Foxtable.RibbonMenu.MenuButton)
         '永久筛选_数值筛选
-        Dim menuButtonDateFilter = DirectCast(menu.Items("ValueFilter"), Foxtable.RibbonMenu.MenuButton)
+        Dim menuButtonValueFilter = DirectCast(menu.Items("ValueFilter"), Foxtable.RibbonMenu.MenuButton)
         '永久筛选_筛选为True
         Dim buttonFilterTrue = DirectCast(menu.Items("FilterTrue"), Foxtable.RibbonMenu.Button)
         '永久筛选_筛选为False
@@ -550,9 +550,9 @@ Public Module UserCode
         '永久筛选_不为空
         Dim buttonNotNull = DirectCast(menu.Items("NotNull"), Foxtable.RibbonMenu.Button)
         If col.IsDate Then
-            menuButtonDateFilter.Text = "日期筛选"
+            menuButtonValueFilter.Text = "日期筛选"
         ElseIf col.IsNumeric Then
-            menuButtonDateFilter.Text = "数值筛选"
+            menuButtonValueFilter.Text = "数值筛选"
         End If
 
         '行数小于0
@@ -560,22 +560,22 @@ Public Module UserCode
             buttonFilterTrue.Visible = False
             buttonFilterFalse.Visible = False
             buttonLess.Visible = False
-            buttonLessOrEquel.Visible = False
+            buttonLessOrEqual.Visible = False
             buttonMore.Visible = False
-            buttonMoreOrEquel.Visible = False
+            buttonMoreOrEqual.Visible = False
             buttonEqual.Visible = False
             buttonNotEqual.Visible = False
-            menuButtonSameField.Visible = False
+            menuButtonSamePeriod.Visible = False
             Separator.Visible = False
 
             ' Without a current row, the Period submenu is shown for every date column. With a row
             ' it is shown only for date-only columns, as on the other branch.
-            menuButtonField.Visible = col.IsDate
+            menuButtonPeriod.Visible = col.IsDate
         Else
             ' The Period submenu needs a pure date column. Date-time columns get only the
             ' SamePeriod submenu.
-            menuButtonField.Visible = col.IsDate AndAlso col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date
-            menuButtonSameField.Visible = col.IsDate
+            menuButtonPeriod.Visible = col.IsDate AndAlso col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date
+            menuButtonSamePeriod.Visible = col.IsDate
 
             ' The separator shows only when at least one of the date, string or numeric filter
             ' groups can appear.
@@ -583,16 +583,16 @@ Public Module UserCode
             menuButtonStringFilter.Visible = col.IsString
 
 
-            menuButtonDateFilter.Visible = col.IsDate Or col.IsNumeric
+            menuButtonValueFilter.Visible = col.IsDate Or col.IsNumeric
             If col.IsDate Then
                 ''设置显示对应的月份
-                menuButtonSameField.Items("Year").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
-                menuButtonSameField.Items("Quarter").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
-                menuButtonSameField.Items("Month").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
-                menuButtonSameField.Items("Week").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
-                menuButtonSameField.Items("Day").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
-                menuButtonSameField.Items("Hour").Visible = Not (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
-                menuButtonSameField.Items("Minute").Visible = Not (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
+                menuButtonSamePeriod.Items("Year").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
+                menuButtonSamePeriod.Items("Quarter").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
+                menuButtonSamePeriod.Items("Month").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
+                menuButtonSamePeriod.Items("Week").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
+                menuButtonSamePeriod.Items("Day").Visible = (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
+                menuButtonSamePeriod.Items("Hour").Visible = Not (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
+                menuButtonSamePeriod.Items("Minute").Visible = Not (col.DataCol.DateTimeFormat = Foxtable.DateTimeFormatEnum.Date)
 
             End If
 
@@ -603,8 +603,8 @@ Public Module UserCode
                 buttonNotEqual.Visible = False
                 buttonLess.Visible = False
                 buttonMore.Visible = False
-                buttonLessOrEquel.Visible = False
-                buttonMoreOrEquel.Visible = False
+                buttonLessOrEqual.Visible = False
+                buttonMoreOrEqual.Visible = False
                 buttonNull.Visible = False
                 buttonNotNull.Visible = False
             Else
@@ -620,13 +620,13 @@ Public Module UserCode
                 If curTable.Current.IsNull(curTable.ColSel) OrElse col.IsString Then
                     buttonLess.Visible = False
                     buttonMore.Visible = False
-                    buttonLessOrEquel.Visible = False
-                    buttonMoreOrEquel.Visible = False
+                    buttonLessOrEqual.Visible = False
+                    buttonMoreOrEqual.Visible = False
                 Else
                     buttonLess.Visible = True
                     buttonMore.Visible = True
-                    buttonLessOrEquel.Visible = True
-                    buttonMoreOrEquel.Visible = True
+                    buttonLessOrEqual.Visible = True
+                    buttonMoreOrEqual.Visible = True
                 End If
             End If
 
@@ -637,7 +637,7 @@ Public Module UserCode
             If curTable.Current.IsNull(curTable.ColSel) Then
                 buttonEqual.Visible = False
                 buttonNotEqual.Visible = False
-                ' This is the same item as menuButtonSameField. It is looked up again by name.
+                ' This is the same item as menuButtonSamePeriod. It is looked up again by name.
                 menu.Items("SamePeriod").Visible = False
             Else
                 If col.IsString Then
@@ -649,16 +649,16 @@ Public Module UserCode
                     buttonEqual.Text = "等于 " & curTable.Text
                     buttonNotEqual.Text = "不等于 " & curTable.Text
                     buttonLess.Text = "小于 " & curTable.Text
-                    buttonLessOrEquel.Text = "不大于 " & curTable.Text
+                    buttonLessOrEqual.Text = "不大于 " & curTable.Text
                     buttonMore.Text = "大于 " & curTable.Text
-                    buttonMoreOrEquel.Text = "不小于 " & curTable.Text
+                    buttonMoreOrEqual.Text = "不小于 " & curTable.Text
                 ElseIf col.IsDate Then
                     buttonEqual.Text = "等于 " & curTable.Text
                     buttonNotEqual.Text = "不等于 " & curTable.Text
                     buttonLess.Text = "早于 " & curTable.Text
                     buttonMore.Text = "晚于 " & curTable.Text
-                    buttonLessOrEquel.Text = "不晚于 " & curTable.Text
-                    buttonMoreOrEquel.Text = "不早于 " & curTable.Text
+                    buttonLessOrEqual.Text = "不晚于 " & curTable.Text
+                    buttonMoreOrEqual.Text = "不早于 " & curTable.Text
 
                 End If
 
