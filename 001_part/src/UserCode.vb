@@ -112,12 +112,12 @@ Public Module UserCode
     Public Sub ValueChanged_2ec9da85(ByVal e As Foxtable.ControlEventArgs)
 
         Dim value As String
-        value = CType(e.Form.Controls("TextBox1"), Object).value
+        value = e.Form.Controls("TextBox1").value
         Dim val As List(Of String)
         val = DataTables("客户信息").GetUniqueValues("", "客户编号")
         For Each s As String In val
             If value = s Then
-                CType(e.Form.Controls("TextBox1"), Object).value = Nothing
+                e.Form.Controls("TextBox1").value = Nothing
                 e.Form.Controls("textbox1").Select()
                 MessageBox.Show("客户编号已经存在请重新输入!!")
             End If
@@ -151,7 +151,7 @@ Public Module UserCode
         Dim DtableRows As Foxtable.DataRow
         ' The contract is found by the 合同编号 stored on the payment row, not by any current row.
         DtableRows = DataTables("合同信息").Find("[合同编号] = '" & Frow("合同编号") & "'")
-        If DtableRows Is Nothing <> True Then
+        If DtableRows IsNot Nothing Then
             If Tables("收款管理").Current.IsNull("收款类型") Then
                 MessageBox.Show("收款类型不能为空!")
 
@@ -182,7 +182,7 @@ Public Module UserCode
             Dim RowS As Foxtable.DataRow
             ' Without a contract, the payment is posted to the repair order of its 维修单号.
             RowS = DataTables("维修单管理").Find("[维修单号] = '" & Frow("维修单号") & "'")
-            If RowS Is Nothing <> True Then
+            If RowS IsNot Nothing Then
                 If Tables("收款管理").Current.IsNull("收款类型") Then
                     MessageBox.Show("收款类型不能为空!")
 
@@ -211,12 +211,12 @@ Public Module UserCode
 
     Public Sub ValueChanged_3adc44f1(ByVal e As Foxtable.ControlEventArgs)
         Dim value As String
-        value = CType(e.Form.Controls("TextBox2"), Object).value
+        value = e.Form.Controls("TextBox2").value
         Dim val As List(Of String)
         val = DataTables("已售设备").GetUniqueValues("", "设备编号")
         For Each s As String In val
             If value = s Then
-                CType(e.Form.Controls("TextBox2"), Object).value = Nothing
+                e.Form.Controls("TextBox2").value = Nothing
                 e.Form.Controls("textbox2").Select()
                 MessageBox.Show("设备编号已经存在请重新输入!!")
             End If
@@ -249,12 +249,12 @@ Public Module UserCode
     Public Sub ValueChanged_41c43dba(ByVal e As Foxtable.ControlEventArgs)
 
         Dim value As String
-        value = CType(e.Form.Controls("TextBox2"), Object).value
+        value = e.Form.Controls("TextBox2").value
         Dim val As List(Of String)
         val = DataTables("合同信息").GetUniqueValues("", "客户编号")
         For Each s As String In val
             If value = s Then
-                CType(e.Form.Controls("TextBox2"), Object).value = Nothing
+                e.Form.Controls("TextBox2").value = Nothing
                 e.Form.Controls("textbox2").Select()
                 MessageBox.Show("客户编号已经存在请重新输入!!")
             End If
@@ -407,12 +407,12 @@ Public Module UserCode
 
     Public Sub ValueChanged_6df6a7cb(ByVal e As Foxtable.ControlEventArgs)
         Dim value As String
-        value = CType(e.Form.Controls("TextBox2"), Object).value
+        value = e.Form.Controls("TextBox2").value
         Dim val As List(Of String)
         val = DataTables("维修单管理").GetUniqueValues("", "维修单号")
         For Each s As String In val
             If value = s Then
-                CType(e.Form.Controls("TextBox2"), Object).value = Nothing
+                e.Form.Controls("TextBox2").value = Nothing
                 e.Form.Controls("textbox2").Select()
                 MessageBox.Show("维修单号已经存在请重新输入!!")
             End If
@@ -548,7 +548,7 @@ Public Module UserCode
         Dim row As Foxtable.Row
         row = Tables("已售设备").Current
         Dim Txt As String
-        Txt = CType(e.Form.Controls("TextBox2"), Object).value
+        Txt = e.Form.Controls("TextBox2").value
         ' The typed number is copied into the row before the checks, so an empty box fails the
         ' 设备编号 check.
         row("设备编号") = Txt
@@ -638,7 +638,7 @@ Public Module UserCode
         Dim row As Foxtable.Row
         row = Tables("客户信息").Current
         Dim Txt As String
-        Txt = CType(e.Form.Controls("TextBox1"), Object).value
+        Txt = e.Form.Controls("TextBox1").value
         ' The number is copied from the box before the null check, so an empty box blocks the
         ' save.
         row("客户编号") = Txt
@@ -663,7 +663,7 @@ Public Module UserCode
         Dim row As Foxtable.Row
         row = Tables("维修单管理").Current
         Dim Txt As String
-        Txt = CType(e.Form.Controls("TextBox2"), Object).value
+        Txt = e.Form.Controls("TextBox2").value
         ' The number is copied into the row before the checks, so an empty box stops the save.
         row("维修单号") = Txt
         If Tables("维修单管理").Current.IsNull("维修单号") Then
@@ -842,7 +842,7 @@ Public Module UserCode
         Dim row As Foxtable.Row
         row = Tables("已售设备").Current
         Dim Txt As String
-        Txt = CType(e.Form.Controls("TextBox2"), Object).value
+        Txt = e.Form.Controls("TextBox2").value
         If Tables("已售设备").Current.IsNull("设备编号") Then
             MessageBox.Show("设备编号不能为空!")
         ElseIf Tables("已售设备").Current.IsNull("设备名称") Then
@@ -898,35 +898,35 @@ Public Module UserCode
         Select Case FieldName
 
             Case "客户编号"
-                If e.Form.Controls("TextBox1").Value Is Nothing <> True Then
+                If e.Form.Controls("TextBox1").Value IsNot Nothing Then
                     Filter = "客户编号 = '" & e.Form.Controls("TextBox1").Value & "'"
                 Else
                     Tables("收款管理").ApplyFilter = False
                 End If
 
             Case "合同编号"
-                If e.Form.Controls("TextBox1").Value Is Nothing <> True Then
+                If e.Form.Controls("TextBox1").Value IsNot Nothing Then
                     Filter = "合同编号 = '" & e.Form.Controls("TextBox1").Value & "'"
                 Else
                     Tables("收款管理").ApplyFilter = False
                 End If
 
             Case "维修单号"
-                If e.Form.Controls("TextBox1").Value Is Nothing <> True Then
+                If e.Form.Controls("TextBox1").Value IsNot Nothing Then
                     Filter = "维修单号 = '" & e.Form.Controls("TextBox1").Value & "'"
                 Else
                     Tables("收款管理").ApplyFilter = False
                 End If
 
             Case "收款类型"
-                If e.Form.Controls("TextBox1").Value Is Nothing <> True Then
+                If e.Form.Controls("TextBox1").Value IsNot Nothing Then
                     Filter = "收款类型 = '" & e.Form.Controls("TextBox1").Value & "'"
                 Else
                     Tables("收款管理").ApplyFilter = False
                 End If
 
             Case "收款人"
-                If e.Form.Controls("TextBox1").Value Is Nothing <> True Then
+                If e.Form.Controls("TextBox1").Value IsNot Nothing Then
                     Filter = "收款人 = '" & e.Form.Controls("TextBox1").Value & "'"
                 Else
                     Tables("收款管理").ApplyFilter = False
