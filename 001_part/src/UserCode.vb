@@ -148,10 +148,10 @@ Public Module UserCode
     Public Sub Click_33dc1cfa(ByVal e As Foxtable.ControlEventArgs)
         Dim Frow As Foxtable.Row
         Frow = Tables("收款管理").Current
-        Dim DtableRows As Foxtable.DataRow
+        Dim contractRow As Foxtable.DataRow
         ' The contract is found by the 合同编号 stored on the payment row, not by any current row.
-        DtableRows = DataTables("合同信息").Find("[合同编号] = '" & Frow("合同编号") & "'")
-        If DtableRows IsNot Nothing Then
+        contractRow = DataTables("合同信息").Find("[合同编号] = '" & Frow("合同编号") & "'")
+        If contractRow IsNot Nothing Then
             If Tables("收款管理").Current.IsNull("收款类型") Then
                 MessageBox.Show("收款类型不能为空!")
 
@@ -168,21 +168,21 @@ Public Module UserCode
                 ' contract. Example: contract 已收款 200, 未收款 800, 本次收款 300 gives 500 and 500.
                 Tables("收款管理").Current.Save()
                 Frow("是否结账") = True
-                DtableRows("已收款") = Frow("本次收款") + DtableRows("已收款")
-                DtableRows("未收款") = DtableRows("未收款") - Frow("本次收款")
+                contractRow("已收款") = Frow("本次收款") + contractRow("已收款")
+                contractRow("未收款") = contractRow("未收款") - Frow("本次收款")
                 ' The payment row keeps a copy of the contract's balance as it stands after this
                 ' payment.
-                Frow("已收款") = DtableRows("已收款")
-                Frow("未收款") = DtableRows("未收款")
+                Frow("已收款") = contractRow("已收款")
+                Frow("未收款") = contractRow("未收款")
                 Forms("付款信息").Close()
 
             End If
         Else
 
-            Dim RowS As Foxtable.DataRow
+            Dim orderRow As Foxtable.DataRow
             ' Without a contract, the payment is posted to the repair order of its 维修单号.
-            RowS = DataTables("维修单管理").Find("[维修单号] = '" & Frow("维修单号") & "'")
-            If RowS IsNot Nothing Then
+            orderRow = DataTables("维修单管理").Find("[维修单号] = '" & Frow("维修单号") & "'")
+            If orderRow IsNot Nothing Then
                 If Tables("收款管理").Current.IsNull("收款类型") Then
                     MessageBox.Show("收款类型不能为空!")
 
@@ -197,10 +197,10 @@ Public Module UserCode
                 Else
                     Tables("收款管理").Current.Save()
                     Frow("是否结账") = True
-                    RowS("已收款") = Frow("本次收款") + RowS("已收款")
-                    RowS("未收款") = RowS("未收款") - Frow("本次收款")
-                    Frow("已收款") = RowS("已收款")
-                    Frow("未收款") = RowS("未收款")
+                    orderRow("已收款") = Frow("本次收款") + orderRow("已收款")
+                    orderRow("未收款") = orderRow("未收款") - Frow("本次收款")
+                    Frow("已收款") = orderRow("已收款")
+                    Frow("未收款") = orderRow("未收款")
                     Forms("付款信息").Close()
                 End If
             Else
@@ -719,9 +719,9 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_c1631c0d(ByVal e As Foxtable.ControlEventArgs)
-        Dim row1, row2 As Foxtable.Row
-        row1 = Tables("收款管理").Current
-        row2 = Tables("维修单管理").Current
+        Dim row, orderRow As Foxtable.Row
+        row = Tables("收款管理").Current
+        orderRow = Tables("维修单管理").Current
         If Tables("收款管理").Current.IsNull("收款类型") Then
             MessageBox.Show("收款类型不能为空!")
 
@@ -737,11 +737,11 @@ Public Module UserCode
             ' The amount is posted to the current 维修单管理 row, the same row Click_4afba166 copied
             ' the balance from, so it must not change while the form is open.
             Tables("收款管理").Current.Save()
-            row1("是否结账") = True
-            row2("已收款") = row1("本次收款") + row2("已收款")
-            row2("未收款") = row2("未收款") - row1("本次收款")
-            row1("已收款") = row2("已收款")
-            row1("未收款") = row2("未收款")
+            row("是否结账") = True
+            orderRow("已收款") = row("本次收款") + orderRow("已收款")
+            orderRow("未收款") = orderRow("未收款") - row("本次收款")
+            row("已收款") = orderRow("已收款")
+            row("未收款") = orderRow("未收款")
             Forms("维修收款").Close()
         End If
     End Sub
