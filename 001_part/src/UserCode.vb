@@ -44,12 +44,9 @@ Public Module UserCode
         Else
             CTable.Filter = "[客户编号] = '" & PTable.Current("客户编号") & "'"
         End If
-        PTable = Nothing
     End Sub
 
     Public Sub Click_0bfa6907(ByVal e As Foxtable.ControlEventArgs)
-        Dim row As Foxtable.Row
-        row = Tables("收款管理").Current
         If Tables("收款管理").Current.IsNull("收款类型") Then
             MessageBox.Show("收款类型不能为空!")
 
@@ -86,8 +83,6 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_2e90f1a2(ByVal e As Foxtable.ControlEventArgs)
-        Dim row As Foxtable.Row
-        row = Tables("收款管理").Current
         If Tables("收款管理").Current.IsNull("收款类型") Then
             MessageBox.Show("收款类型不能为空!")
 
@@ -450,9 +445,6 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_73065652(ByVal e As Foxtable.ControlEventArgs)
-        Dim row As Foxtable.Row
-
-        row = Tables("已售配件").Current
         If Tables("已售配件").Current.IsNull("配件名称") Then
             MessageBox.Show("配件名称不能为空!")
 
@@ -759,7 +751,6 @@ Public Module UserCode
         Else
             CTable1.Filter = "[客户编号] = '" & PTable1.Current("客户编号") & "'"
         End If
-        PTable1 = Nothing
 
         CTable2 = Tables("维修设备管理")
         CTable3 = Tables("收款管理")
@@ -771,7 +762,6 @@ Public Module UserCode
             CTable2.Filter = "[维修单号] = '" & PTable2.Current("维修单号") & "'"
             CTable3.Filter = "[维修单号] = '" & PTable2.Current("维修单号") & "'"
         End If
-        PTable2 = Nothing
 
         Dim CTable4, PTable3 As Foxtable.Table
         CTable4 = Tables("已售配件")
@@ -781,7 +771,6 @@ Public Module UserCode
         Else
             CTable4.Filter = "[设备编号] = '" & PTable3.Current("设备编号") & "'"
         End If
-        PTable3 = Nothing
     End Sub
 
     Public Sub Click_c68a4fb4(ByVal e As Foxtable.ControlEventArgs)
@@ -819,8 +808,6 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_d09a207c(ByVal e As Foxtable.ControlEventArgs)
-        Dim row As Foxtable.Row
-        row = Tables("收款管理").Current
         If Tables("收款管理").Current.IsNull("收款类型") Then
             MessageBox.Show("收款类型不能为空!")
 
@@ -839,10 +826,6 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_d116db68(ByVal e As Foxtable.ControlEventArgs)
-        Dim row As Foxtable.Row
-        row = Tables("已售设备").Current
-        Dim Txt As String
-        Txt = e.Form.Controls("TextBox2").value
         If Tables("已售设备").Current.IsNull("设备编号") Then
             MessageBox.Show("设备编号不能为空!")
         ElseIf Tables("已售设备").Current.IsNull("设备名称") Then
@@ -1165,8 +1148,6 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_f6e33c6e(ByVal e As Foxtable.ControlEventArgs)
-        Dim row As Foxtable.Row
-        row = Tables("维修设备管理").Current
         '验证信息是否完整
         If Tables("维修设备管理").Current.IsNull("设备编号") Then
             MessageBox.Show("设备编号不能为空!")
